@@ -3,7 +3,7 @@
 ' arrives with its full URL: each GET is answered with the file <root>/<host><path> (query left off),
 ' or 404 when there is none, and its URL is printed.
 ' Usage: mono StubServer.exe PORT ROOT
-Module Stub_Server
+Public Module Stub_Server
 
     Sub Main(ByVal args() As String)
 
@@ -18,11 +18,15 @@ Module Stub_Server
         Dim stub_Listener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, stub_Port)
         stub_Listener.Start()
 
+        ' Accepts until the listener is stopped.
         Dim stub_Thread As New Threading.Thread(Sub()
-                                                    While True
-                                                        Dim stub_Client As Net.Sockets.TcpClient = stub_Listener.AcceptTcpClient()
-                                                        Threading.ThreadPool.QueueUserWorkItem(Sub() Answer(stub_Client, stub_Root))
-                                                    End While
+                                                    Try
+                                                        While True
+                                                            Dim stub_Client As Net.Sockets.TcpClient = stub_Listener.AcceptTcpClient()
+                                                            Threading.ThreadPool.QueueUserWorkItem(Sub() Answer(stub_Client, stub_Root))
+                                                        End While
+                                                    Catch ex As Exception
+                                                    End Try
                                                 End Sub)
         stub_Thread.IsBackground = True
         stub_Thread.Start()
