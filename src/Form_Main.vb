@@ -8,7 +8,8 @@ Public Class Form_Main
 
     Private JOB_Abort As Boolean = False
     Private JOB_URLs As New Hashtable
-    Private JOB_STATUS As New Hashtable
+    ' The submit threads write their status here at the same time.
+    Private JOB_STATUS As Hashtable = Hashtable.Synchronized(New Hashtable)
 
     Private Sub Form_Main_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
 
@@ -611,7 +612,7 @@ Public Class Form_Main
 
         JOB_Abort = False
         JOB_URLs = New Hashtable
-        JOB_STATUS = New Hashtable
+        JOB_STATUS = Hashtable.Synchronized(New Hashtable)
 
         Dim my_PingCount As Integer = 0
         Dim my_TOTAL As Integer = ListView_PING.Items.Count
@@ -725,7 +726,7 @@ Public Class Form_Main
                     ' count before the next batch.
                     If jobTotDone = JOB_URLs.Count Then
                         threadsSTARTED = 0
-                        JOB_STATUS = New Hashtable
+                        JOB_STATUS = Hashtable.Synchronized(New Hashtable)
                         JOB_URLs = New Hashtable
                         Exit While
 
