@@ -750,7 +750,7 @@ Public Class Form_Main
         Try
             If Not Directory.Exists(DAT_Path & "report") Then Directory.CreateDirectory(DAT_Path & "report")
             list_RawData.Sort()
-            Dim report_Write As New StreamWriter(DAT_Path & "report\report_" & my_URL.Replace(".", "_") & "_" & my_Get_Date(DateTime.MinValue) & "_" & my_Get_Time(DateTime.MinValue).Replace(":", "") & ".csv", False)
+            Dim report_Write As New StreamWriter(DAT_Path & "report\report_" & System.Text.RegularExpressions.Regex.Replace(my_URL, "[^\w-]", "_") & "_" & my_Get_Date(DateTime.MinValue) & "_" & my_Get_Time(DateTime.MinValue).Replace(":", "") & ".csv", False)
             ' Each row is "index,id,status". Errors go to a separate file, written only when there
             ' are any.
             report_Write.WriteLine(Join(list_RawData.ToArray, vbCrLf))
@@ -758,7 +758,7 @@ Public Class Form_Main
 
             If list_RawDataERR.Count > 0 Then
                 list_RawDataERR.Sort()
-                Dim report_WriteERR As New StreamWriter(DAT_Path & "report\report_errors_" & my_URL.Replace(".", "_") & "_" & my_Get_Date(DateTime.MinValue) & "_" & my_Get_Time(DateTime.MinValue).Replace(":", "") & ".csv", False)
+                Dim report_WriteERR As New StreamWriter(DAT_Path & "report\report_errors_" & System.Text.RegularExpressions.Regex.Replace(my_URL, "[^\w-]", "_") & "_" & my_Get_Date(DateTime.MinValue) & "_" & my_Get_Time(DateTime.MinValue).Replace(":", "") & ".csv", False)
                 report_WriteERR.WriteLine(Join(list_RawDataERR.ToArray, vbCrLf))
                 report_WriteERR.Close()
             End If

@@ -86,6 +86,12 @@ Public Class Job_Tests
         Assert.Equal("00006,offline-service.example,ERR: TIMEOUT", IO.File.ReadAllText(DAT_Path & "report/" & reportFiles(0)).Trim)
         Assert.Matches("^report_mysite_com_\d{4}-\d\d-\d\d_\d{6}\.csv$", reportFiles(1))
         Assert.Equal(9, IO.File.ReadAllLines(DAT_Path & "report/" & reportFiles(1)).Length)
+
+        ' A page below the domain still gives a report in report/.
+        frm.TextBox_URL.Text = "mysite.com/blog?p=1"
+        frm.Button_Submit.PerformClick()
+        Assert.Empty(Messages)
+        Assert.Single(IO.Directory.GetFiles(DAT_Path & "report", "report_mysite_com_blog_p_1_*.csv"))
         frm.Close()
 
     End Sub
