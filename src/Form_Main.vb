@@ -791,8 +791,6 @@ Public Class Form_Main
 
             Try
 
-                my_Response = Nothing
-                my_Request = Nothing
                 my_Request = WebRequest.Create(my_URL_Data(1))
                 my_Request.Timeout = 10000
                 my_Response = my_Request.GetResponse()
@@ -823,7 +821,7 @@ Public Class Form_Main
                 reader = New BinaryReader(receiveStream)
                 ' The body is read only to complete the request and is then discarded. A read
                 ' error still ends as OK, because a response was received.
-                Dim BuffRead() As Byte = reader.ReadBytes(my_Response.ContentLength)
+                reader.ReadBytes(my_Response.ContentLength)
             Catch ex As Exception
 
                 If DEBUG_DEV Then
