@@ -497,7 +497,7 @@ Public Class Form_Main
         Dim myLineEnc As String = ""
         Dim myDBstart As Boolean = False
 
-        Dim hashDupURLip As New Hashtable
+        Dim hashDupURLdomain As New Hashtable
         Dim hashtable_dup As New Hashtable
         Dim dupURL As Integer = 0
         For Each myLine In str_Text_Array
@@ -533,26 +533,26 @@ Public Class Form_Main
                         Else
                             hashtable_dup.Add(myLine.ToUpper, myLine.ToUpper)
 
-                            Dim dupURLip As Integer = 0
+                            Dim dupURLdomain As Integer = 0
                             ' The id is the host between the scheme and the first "/".
-                            Dim dupIP As String = Parse_Page_Data(myLine, "http://|/", False, False, False, True)
-                            If dupIP = "" Then dupIP = Parse_Page_Data(myLine, "https://|/", False, False, False, True)
-                            If dupIP = "" Then
+                            Dim dupDomain As String = Parse_Page_Data(myLine, "http://|/", False, False, False, True)
+                            If dupDomain = "" Then dupDomain = Parse_Page_Data(myLine, "https://|/", False, False, False, True)
+                            If dupDomain = "" Then
                                 my_MsgBox("Domain name not found: " & myLine, MessageBoxIcon.Error, False)
                                 Exit For
                             Else
-                                If Not hashDupURLip.ContainsKey(dupIP.ToLower) Then
-                                    hashDupURLip.Add(dupIP.ToLower, 1)
+                                If Not hashDupURLdomain.ContainsKey(dupDomain.ToLower) Then
+                                    hashDupURLdomain.Add(dupDomain.ToLower, 1)
                                 Else
-                                    dupURLip = hashDupURLip(dupIP.ToLower) + 1
-                                    hashDupURLip(dupIP.ToLower) = dupURLip
+                                    dupURLdomain = hashDupURLdomain(dupDomain.ToLower) + 1
+                                    hashDupURLdomain(dupDomain.ToLower) = dupURLdomain
                                 End If
 
                                 ' The first URL on a host keeps the bare host as its id. Later
                                 ' ones get a counter, so each id stays unique. For example, a
                                 ' second URL on a.com becomes "a.com [URL 02]".
-                                If dupURLip <> 0 Then dupIP &= " [URL " & dupURLip.ToString.PadLeft(2, "0") & "]"
-                                myLineEnc = my_Encrypt(dupIP & "|" & myLine, Nothing)
+                                If dupURLdomain <> 0 Then dupDomain &= " [URL " & dupURLdomain.ToString.PadLeft(2, "0") & "]"
+                                myLineEnc = my_Encrypt(dupDomain & "|" & myLine, Nothing)
                                 If myLineEnc = "" Then
                                     my_MsgBox("Encrypt error: " & myLine, MessageBoxIcon.Error, False)
                                     Exit For
